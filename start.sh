@@ -16,7 +16,7 @@ psql_admin() { runuser -u postgres -- psql -v ON_ERROR_STOP=1 -qtA "$@"; }
     psql_admin -c "CREATE ROLE dietary LOGIN PASSWORD 'dietary'"
 [ "$(psql_admin -c "SELECT 1 FROM pg_database WHERE datname = 'dietary'")" = 1 ] ||
     psql_admin -c "CREATE DATABASE dietary OWNER dietary"
-PGPASSWORD=dietary psql -h 127.0.0.1 -U dietary -d dietary -v ON_ERROR_STOP=1 -q -f src/Schema.sql
+PGPASSWORD=dietary PGOPTIONS="-c client_min_messages=warning" psql -h 127.0.0.1 -U dietary -d dietary -v ON_ERROR_STOP=1 -q -f src/Schema.sql
 
 [ -f run/fastcgi.pid ] && kill "$(cat run/fastcgi.pid)" 2>/dev/null && sleep 1 || true
 [ -f run/nginx.pid ] && kill "$(cat run/nginx.pid)" 2>/dev/null && sleep 1 || true
