@@ -14,7 +14,7 @@ Public Class ChartTests
     End Function
 
     Private Shared Function Period(ByVal type As String) As Dictionary(Of String, String)
-        Return New Dictionary(Of String, String) From {{"type", "" & type}}
+        Return New Dictionary(Of String, String) From {{"type", type}}
     End Function
 
     Private Shared Function Bar(ByVal color As String, ByVal name As String, ByVal value As Integer) As String
