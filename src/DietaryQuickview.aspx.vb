@@ -68,7 +68,7 @@ Public Class Dietary_DietaryQuickview
             ' Callers must pass YESTER, WEEKLY or MONTHLY. With any other value, no opening graph
             ' element is written, but the sets and the closing tag still are.
             If paramData("type") = "YESTER" Then
-                GraphString.Append("<graph xAxisName='Today(" & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & ")' yAxisName='Count'>")
+                GraphString.Append("<graph xAxisName='Yesterday(" & Date.Today.AddDays(-1).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & ")' yAxisName='Count'>")
             ElseIf paramData("type") = "WEEKLY" Then
                 ' The label runs from seven days back to today. Which rows are counted depends
                 ' only on the type passed to the data layer.
