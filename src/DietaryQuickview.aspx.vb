@@ -72,9 +72,9 @@ Public Class Dietary_DietaryQuickview
             ElseIf paramData("type") = "WEEKLY" Then
                 ' The label runs from seven days back to today. Which rows are counted depends
                 ' only on the type passed to the data layer.
-                GraphString.Append("<graph xAxisName='" & (Date.Today.AddDays(-7).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>"))
+                GraphString.Append("<graph xAxisName='" & Date.Today.AddDays(-7).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>")
             ElseIf paramData("type") = "MONTHLY" Then
-                GraphString.Append("<graph xAxisName='" & (Date.Today.AddDays(-30).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>"))
+                GraphString.Append("<graph xAxisName='" & Date.Today.AddDays(-30).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>")
             End If
 
             For Each r As DataRow In dBookingchart.Rows
@@ -94,9 +94,9 @@ Public Class Dietary_DietaryQuickview
             If paramData("type") = "TODAY" Then
                 GraphString.Append("<graph xAxisName='Today(" & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & ")' yAxisName='Count'>")
             ElseIf paramData("type") = "WEEKLY" Then
-                GraphString.Append("<graph xAxisName='" & (Date.Today.AddDays(-7).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>"))
+                GraphString.Append("<graph xAxisName='" & Date.Today.AddDays(-7).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>")
             ElseIf paramData("type") = "MONTHLY" Then
-                GraphString.Append("<graph xAxisName='" & (Date.Today.AddDays(-30).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>"))
+                GraphString.Append("<graph xAxisName='" & Date.Today.AddDays(-30).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>")
             End If
             For Each r As DataRow In dBookingcancelchart.Rows
                 GraphString.Append("<set color='A10303' name='" & r("DTC_DESC") & "'  value='" & r("cnt") & "' toolText='' showName='0' />")
@@ -114,9 +114,9 @@ Public Class Dietary_DietaryQuickview
             If paramData("type") = "TODAY" Then
                 GraphString.Append("<graph xAxisName='Today(" & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & ")' yAxisName='Count'>")
             ElseIf paramData("type") = "WEEKLY" Then
-                GraphString.Append("<graph xAxisName='" & (Date.Today.AddDays(-7).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>"))
+                GraphString.Append("<graph xAxisName='" & Date.Today.AddDays(-7).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>")
             ElseIf paramData("type") = "MONTHLY" Then
-                GraphString.Append("<graph xAxisName='" & (Date.Today.AddDays(-30).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>"))
+                GraphString.Append("<graph xAxisName='" & Date.Today.AddDays(-30).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>")
             End If
             For Each r As DataRow In dBookingVsCancelchart.Rows
                 GraphString.Append("<set color='9B72CF' name='" & r("DPC_DESC") & "'  value='" & r("cnt") & "' toolText='' showName='0' />")
@@ -141,9 +141,9 @@ Public Class Dietary_DietaryQuickview
             If paramData("type") = "TODAY" Then
                 GraphString.Append("<graph xAxisName='Today(" & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & ")' yAxisName='Count'>")
             ElseIf paramData("type") = "WEEKLY" Then
-                GraphString.Append("<graph xAxisName='" & (Date.Today.AddDays(-7).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>"))
+                GraphString.Append("<graph xAxisName='" & Date.Today.AddDays(-7).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>")
             ElseIf paramData("type") = "MONTHLY" Then
-                GraphString.Append("<graph xAxisName='" & (Date.Today.AddDays(-30).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>"))
+                GraphString.Append("<graph xAxisName='" & Date.Today.AddDays(-30).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & " - " & Date.Today.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "' yAxisName='Count'>")
             End If
 
             ' The Booking bar is the total of cnt over every summary row, approved or not.
